@@ -54,9 +54,9 @@ Module Module1
             NbFldr = UBound(FoldCR)
             For i = 0 To NbFldr
                 ' Folders are deleted inside the master copy itself, so only fmllstsCR, mstrlstsCR
-                ' and top-level files are copied. The match is exact and case-sensitive and relies
-                ' on GetDirectories returning paths built from the literal above.
-                If FoldCR(i) <> "C:\WINDOWS\lrdilah\dfdilahCR\fmllstsCR" And FoldCR(i) <> "C:\WINDOWS\lrdilah\dfdilahCR\mstrlstsCR" Then
+                ' and top-level files are copied. The match is exact and case-sensitive; Path.Combine
+                ' joins the names as GetDirectories does.
+                If FoldCR(i) <> Path.Combine("C:\WINDOWS\lrdilah\dfdilahCR", "fmllstsCR") And FoldCR(i) <> Path.Combine("C:\WINDOWS\lrdilah\dfdilahCR", "mstrlstsCR") Then
                     Directory.Delete(FoldCR(i), True)
                 End If
             Next

@@ -55,4 +55,30 @@ Public Class SetupTests
         Assert.Equal(code, StoredCode())
     End Sub
 
+    <Fact>
+    Public Sub FirstInstallCopiesTheListsAndEraseCopiesAnew()
+        For Each name As String In {"dfdhlpCR.txt", "dfdstgsCR.txt", "fmllstsCR/dctrsCR.txt", "mstrlstsCR/drgsCR.txt", "other/x.txt"}
+            Dim target As String = Path.Combine(Master, name)
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            File.WriteAllText(target, name)
+        Next
+
+        Module1.Main()
+
+        For Each name As String In {"dfdhlpCR.txt", "dfdstgsCR.txt", "fmllstsCR/dctrsCR.txt", "mstrlstsCR/drgsCR.txt"}
+            Assert.Equal(name, File.ReadAllText(Path.Combine(Data, name)))
+        Next
+        Assert.False(Directory.Exists(Path.Combine(Master, "other")))
+        Assert.False(Directory.Exists(Path.Combine(Data, "other")))
+        Dim code As String = StoredCode()
+        Assert.Matches(CodePattern, code)
+
+        File.WriteAllText(Path.Combine(Data, "mine.txt"), "mine")
+        File.Delete(Path.Combine(Data, "dfdhlpCR.txt"))
+        Module1.NormalSetup()
+        Assert.False(File.Exists(Path.Combine(Data, "mine.txt")))
+        Assert.Equal("dfdhlpCR.txt", File.ReadAllText(Path.Combine(Data, "dfdhlpCR.txt")))
+        Assert.Equal(code, StoredCode())
+    End Sub
+
 End Class
