@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Text.RegularExpressions
 Imports Microsoft.Win32
 Imports Xunit
 
@@ -57,7 +56,8 @@ Public Class SetupTests
 
     <Fact>
     Public Sub FirstInstallCopiesTheListsAndEraseCopiesAnew()
-        For Each name As String In {"dfdhlpCR.txt", "dfdstgsCR.txt", "fmllstsCR/dctrsCR.txt", "mstrlstsCR/drgsCR.txt", "other/x.txt"}
+        Dim copied() As String = {"dfdhlpCR.txt", "dfdstgsCR.txt", "fmllstsCR/dctrsCR.txt", "mstrlstsCR/drgsCR.txt"}
+        For Each name As String In copied.Concat({"other/x.txt"})
             Dim target As String = Path.Combine(Master, name)
             Directory.CreateDirectory(Path.GetDirectoryName(target))
             File.WriteAllText(target, name)
@@ -65,7 +65,7 @@ Public Class SetupTests
 
         Module1.Main()
 
-        For Each name As String In {"dfdhlpCR.txt", "dfdstgsCR.txt", "fmllstsCR/dctrsCR.txt", "mstrlstsCR/drgsCR.txt"}
+        For Each name As String In copied
             Assert.Equal(name, File.ReadAllText(Path.Combine(Data, name)))
         Next
         Assert.False(Directory.Exists(Path.Combine(Master, "other")))
