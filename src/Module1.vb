@@ -201,7 +201,8 @@ Module Module1
         End Select
 
         ' For lgChiffre 6 about 90% of draws fit (900000 of 1000001 values), so 100 tries nearly
-        ' always succeed.
+        ' always succeed. Randomize seeds Rnd from the clock, so each run draws anew.
+        Randomize()
         For i = 1 To 100
             ' Rnd() lies in [0,1) and Math.Round uses banker's rounding, so values span 0 to Pwr.
             ' For lgChiffre 1, 0 to 9 fit and 10 is rejected.

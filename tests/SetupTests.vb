@@ -26,6 +26,13 @@ Public Class SetupTests
         Next
         Assert.Null(Module1.JoRdm(0))
         Assert.Null(Module1.JoRdm(10))
+        ' Rnd(-1) puts the generator back in one fixed state, as at each start; the draws must
+        ' still differ.
+        Rnd(-1)
+        Dim first As Object = Module1.JoRdm(9)
+        Threading.Thread.Sleep(50)
+        Rnd(-1)
+        Assert.NotEqual(first, Module1.JoRdm(9))
     End Sub
 
     <Fact>
