@@ -77,9 +77,9 @@ Module Module1
         ' On vérifie si la valeur 'Add' existe déjà sur la clé.
         If str = Nothing Then
             ' 4 - On donne un nombre au hasard à la valeur pour le Name 'Add'
-            aRand = JoRdm(1)
-            bRand = JoRdm(6)
-            cRand = JoRdm(1)
+            aRand = RandomDigits(1)
+            bRand = RandomDigits(6)
+            cRand = RandomDigits(1)
             ' With every draw succeeding the code has ten characters. For example, 3, 123456 and 7
             ' give "3412345607". A failed draw returns Nothing, which becomes 0 here.
             str0 = (aRand.ToString & "4" & bRand.ToString & "0" & cRand.ToString)
@@ -160,9 +160,9 @@ Module Module1
             Dim aRand, bRand, cRand As Integer
             Dim str0 As String
             ' 4 - On donne un nombre au hasard à la valeur pour le Name 'Add'
-            aRand = JoRdm(1)
-            bRand = JoRdm(6)
-            cRand = JoRdm(1)
+            aRand = RandomDigits(1)
+            bRand = RandomDigits(6)
+            cRand = RandomDigits(1)
             str0 = (aRand.ToString & "4" & bRand.ToString & "0" & cRand.ToString)
             subkey.SetValue("Add", str0)
         End If
@@ -172,7 +172,7 @@ Module Module1
     ''' Returns lgChiffre random digits as a String. Returns Nothing when lgChiffre is outside 1 to
     ''' 9 or when all 100 tries miss.
     ''' </summary>
-    Public Function JoRdm(ByVal lgChiffre As Short) As Object
+    Public Function RandomDigits(ByVal lgChiffre As Short) As Object
         Dim NbAlt As String
         Dim Pwr As Int32
         Dim i As Integer

@@ -20,19 +20,19 @@ Public Class SetupTests
     End Function
 
     <Fact>
-    Public Sub JoRdmGivesThatManyDigitsOnlyForOneToNine()
+    Public Sub RandomDigitsGivesThatManyDigitsOnlyForOneToNine()
         For length As Short = 1 To 9
-            Assert.Matches("^\d{" & length & "}$", CStr(Module1.JoRdm(length)))
+            Assert.Matches("^\d{" & length & "}$", CStr(Module1.RandomDigits(length)))
         Next
-        Assert.Null(Module1.JoRdm(0))
-        Assert.Null(Module1.JoRdm(10))
+        Assert.Null(Module1.RandomDigits(0))
+        Assert.Null(Module1.RandomDigits(10))
         ' Rnd(-1) puts the generator back in one fixed state, as at each start; the draws must
         ' still differ.
         Rnd(-1)
-        Dim first As Object = Module1.JoRdm(9)
+        Dim first As Object = Module1.RandomDigits(9)
         Threading.Thread.Sleep(50)
         Rnd(-1)
-        Assert.NotEqual(first, Module1.JoRdm(9))
+        Assert.NotEqual(first, Module1.RandomDigits(9))
     End Sub
 
     <Fact>
