@@ -176,7 +176,6 @@ Module Module1
         Dim NbAlt As String
         Dim Pwr As Int32
         Dim i As Integer
-        Dim Pwr1 As Object
         Select Case lgChiffre
             Case 1
                 Pwr = 10
@@ -208,8 +207,7 @@ Module Module1
             ' For lgChiffre 1, 0 to 9 fit and 10 is rejected.
             NbAlt = Math.Round(Rnd() * Pwr).ToString
             If NbAlt.Length = lgChiffre Then
-                Pwr1 = NbAlt
-                Return Pwr1
+                Return NbAlt
             End If
         Next
 exitfunc:
