@@ -23,8 +23,8 @@ Module Module1
                 SpecialSetup()
             End If
             If message.ToString = "No" Then
-                ' Answering No here falls through to SpecialSetup, so data is erased only after
-                ' two Yes answers.
+                ' A second question follows: Yes erases the data and copies anew, No restores only
+                ' missing files as above.
                 message = MsgBox("All existing Health-Docs data files will be erased." & vbCrLf & "Do you want to proceed?", MsgBoxStyle.YesNo, "Health-Docs")
                 If message.ToString = "Yes" Then
                     NormalSetup()
