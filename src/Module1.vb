@@ -8,7 +8,7 @@ Module Module1
 
         ' Au lancement du programme
         ' 1 - On vérifie si oui ou non un dossier 'dfdilahCR' est présent dans C:\WINDOWS
-        Dim message As Object
+        Dim message As MsgBoxResult
         ' Only the folder's presence decides between a first install and a reinstall. Its contents
         ' are not checked.
         If Not Directory.Exists("C:\WINDOWS\dfdilahCR") Then
@@ -17,19 +17,18 @@ Module Module1
         Else
             ' 3 - A partir d'ici, le dossier 'dfdilahCR' existe, donc on demande à l'utilisateur s'il veut conserver les fichiers.
             message = MsgBox("There are Health-Docs data files on this computer." & vbCrLf & "Do you want to keep these files?", MsgBoxStyle.YesNo, "Health-Docs")
-            ' MsgBox returns a MsgBoxResult, whose ToString gives "Yes" or "No". Yes keeps the
-            ' data and only restores missing files.
-            If message.ToString = "Yes" Then
+            ' Yes keeps the data and only restores missing files.
+            If message = MsgBoxResult.Yes Then
                 SpecialSetup()
             End If
-            If message.ToString = "No" Then
+            If message = MsgBoxResult.No Then
                 ' A second question follows: Yes erases the data and copies anew, No restores only
                 ' missing files as above.
                 message = MsgBox("All existing Health-Docs data files will be erased." & vbCrLf & "Do you want to proceed?", MsgBoxStyle.YesNo, "Health-Docs")
-                If message.ToString = "Yes" Then
+                If message = MsgBoxResult.Yes Then
                     NormalSetup()
                 End If
-                If message.ToString = "No" Then
+                If message = MsgBoxResult.No Then
                     SpecialSetup()
                 End If
             End If
